@@ -73,7 +73,7 @@ Module Module1
                         For chans = 0 To dataRead - 1
                             ' i starts where the first For loop left it, at the count returned by
                             ' ReadFirst, so each chunk is appended after the previous one.
-                            buffer(i) = CByte(namesBuffer(chans))
+                            buffer(i) = namesBuffer(chans)
                             i = i + 1
                         Next chans
                     End If
