@@ -50,7 +50,7 @@ Module Module1
                 fileSize = agDrvr.Files.GetSize(fileName)
                 ' The upper bound is fileSize, so the array holds fileSize + 1 bytes; for 2500
                 ' that is indices 0 to 2500.
-                buffer = New Byte((fileSize + 1) - 1) {}
+                buffer = New Byte(fileSize) {}
                 'Hints: (size +1) works better and so does (size + 20)
 
                 'initialize the running total
