@@ -33,7 +33,6 @@ Module Module1
             Console.Write("Initializing... ")
             ' With Simulate=true the file read below is skipped.
             agDrvr.Initialize("GPIB0::20::INSTR", False, True, "Cache=true,InterchangeCheck=false,QueryInstrStatus=true,Simulate=true")
-            Dim init As Boolean = agDrvr.Initialized
             Console.Write("Done." + vbCrLf)
 
             'sample code for reading files from internal memory
