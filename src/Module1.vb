@@ -20,7 +20,7 @@ Module Module1
         Dim chans, fileSize, dataRead As Integer
         Dim i, buffSize, totalSize, numRead As Integer
         Dim fileName As String
-        Dim namesBuffer() As Byte
+        Dim readBuffer() As Byte
         Dim binaryData As BinaryWriter
         Dim buffer As Byte()
 
@@ -55,10 +55,10 @@ Module Module1
                 'initialize the running total
                 totalSize = 0
                 'the recommended way (ReadFirst) will give you errors if the values are not correct
-                dataRead = agDrvr.Files.ReadFirst(fileName, namesBuffer, buffSize)
+                dataRead = agDrvr.Files.ReadFirst(fileName, readBuffer, buffSize)
                 i = 0
                 For i = 0 To dataRead - 1
-                    buffer(i) = namesBuffer(i)
+                    buffer(i) = readBuffer(i)
                 Next
 
                 'update the running total of actual bytes read
@@ -67,12 +67,12 @@ Module Module1
                 Do
                     ' A chunk shorter than buffSize ends the loop; a 2500-byte file arrives as
                     ' 1024, 1024 and 452 bytes.
-                    dataRead = agDrvr.Files.ReadNext(namesBuffer, buffSize)
+                    dataRead = agDrvr.Files.ReadNext(readBuffer, buffSize)
                     If dataRead > 0 Then
                         For chans = 0 To dataRead - 1
                             ' i starts where the first For loop left it, at the count returned by
                             ' ReadFirst, so each chunk is appended after the previous one.
-                            buffer(i) = namesBuffer(chans)
+                            buffer(i) = readBuffer(chans)
                             i = i + 1
                         Next chans
                     End If
