@@ -17,7 +17,7 @@ Module Module1
     Sub Main()
 
         Dim agDrvr As New AgilentN67xx
-        Dim chans, fileSize, dataRead As Integer
+        Dim j, fileSize, dataRead As Integer
         Dim i, buffSize, totalSize, numRead As Integer
         Dim fileName As String
         Dim readBuffer() As Byte
@@ -69,12 +69,12 @@ Module Module1
                     ' 1024, 1024 and 452 bytes.
                     dataRead = agDrvr.Files.ReadNext(readBuffer, buffSize)
                     If dataRead > 0 Then
-                        For chans = 0 To dataRead - 1
+                        For j = 0 To dataRead - 1
                             ' i starts where the first For loop left it, at the count returned by
                             ' ReadFirst, so each chunk is appended after the previous one.
-                            buffer(i) = readBuffer(chans)
+                            buffer(i) = readBuffer(j)
                             i = i + 1
-                        Next chans
+                        Next j
                     End If
                     totalSize = totalSize + dataRead
                 Loop While dataRead = buffSize
